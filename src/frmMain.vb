@@ -50,7 +50,7 @@ Public Class frmMain
 
     Function ftp(ByVal soubor As String, ByVal upload As Boolean)
         On Error Resume Next
-        Dim uri As String = "ftp://ftp.upload.example/" & raz & "_" & soubor, username As String = "YOUR_FTP_USERNAME", password As String = "YOUR_FTP_PASSWORD", app As String
+        Dim uri As String = My.Settings.ftpServer & raz & "_" & soubor, username As String = "YOUR_FTP_USERNAME", password As String = "YOUR_FTP_PASSWORD", app As String
         app = GetAppPath()
         Dim Rqst As System.Net.FtpWebRequest = Net.WebRequest.Create(uri)
         Rqst.Credentials = New Net.NetworkCredential(username, password)
@@ -78,7 +78,7 @@ Public Class frmMain
         Dim strAppPath As String
         strAppPath = Reflection.Assembly.GetExecutingAssembly.Location
         intPos = strAppPath.Length - 1
-        While strAppPath.Substring(intPos, 1) <> "\"
+        While strAppPath.Substring(intPos, 1) <> IO.Path.DirectorySeparatorChar
             intPos = intPos - 1
         End While
         strAppPath = strAppPath.Substring(0, intPos)

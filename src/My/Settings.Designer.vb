@@ -43,6 +43,15 @@ Namespace My
                 Return defaultInstance
             End Get
         End Property
+
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(), _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(), _
+         Global.System.Configuration.DefaultSettingValueAttribute("ftp://ftp.upload.example/")> _
+        Public ReadOnly Property ftpServer() As String
+            Get
+                Return CType(Me("ftpServer"), String)
+            End Get
+        End Property
     End Class
 End Namespace
 
