@@ -36,13 +36,13 @@ Public Class frmMain
         nahranoOdes = CLng(ftp("ODESILATEL.DAT", False))
         nahranoPac = CLng(ftp("PACIENT.DAT", False))
         nahranoPatr = CLng(ftp("PARTNER.DAT", False))
-        IO.File.Delete(s1)
-        IO.File.Delete(s2)
-        IO.File.Delete(s3)
         If nahranoOdes <> velikOdes Or nahranoPac <> velikPac Or nahranoPatr <> velikPatr Then
             MsgBox(neuspech, vbOKOnly, "CYRILOR")
             Me.Close()
         Else
+            IO.File.Delete(s1)
+            IO.File.Delete(s2)
+            IO.File.Delete(s3)
             MsgBox("ÚSPĚCH! Soubory byly nahrány.", vbOKOnly, "CYRILOR")
             Me.Close()
         End If

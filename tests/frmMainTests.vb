@@ -89,5 +89,9 @@ Public Class frmMainTests
         volnyPort()
         zapis(soubory.Keys.ToArray())
         Assert.Contains("Technická podpora pro CYRILOR:" & vbCrLf & "email: podpora@helpdesk.example", spust(New frmMain()))
+        For Each soubor In soubory.Keys
+            Assert.True(File.Exists(Path.Combine(slozka, soubor)), soubor & " is lost")
+            File.Delete(Path.Combine(slozka, soubor))
+        Next
     End Sub
 End Class
