@@ -50,6 +50,7 @@ Public Class frmMain
 
     Function ftp(ByVal soubor As String, ByVal upload As Boolean)
         On Error Resume Next
+        ftp = -1
         Dim uri As String = My.Settings.ftpServer & raz & "_" & soubor, username As String = "YOUR_FTP_USERNAME", password As String = "YOUR_FTP_PASSWORD", app As String
         app = GetAppPath()
         Dim Rqst As System.Net.FtpWebRequest = Net.WebRequest.Create(uri)
@@ -70,6 +71,7 @@ Public Class frmMain
             ftp = CStr(response.ContentLength)
             rStream.Close()
             rStream.Dispose()
+            response.Close()
         End If
     End Function
 
