@@ -57,6 +57,7 @@ Public Class frmMain
         Rqst.Credentials = New Net.NetworkCredential(username, password)
         Rqst.UsePassive = True
         Rqst.KeepAlive = True
+        Rqst.EnableSsl = True
         If upload = True Then
             Rqst.Method = Net.WebRequestMethods.Ftp.UploadFile
             Dim bFile As Byte() = IO.File.ReadAllBytes(app & "\" & soubor)

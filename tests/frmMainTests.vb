@@ -37,7 +37,7 @@ Public Class frmMainTests
         l.Start()
         volnyPort = CType(l.LocalEndpoint, Net.IPEndPoint).Port
         l.Stop()
-        Global.ftpcyrilor.My.MySettings.Default("ftpServer") = "ftp://127.0.0.1:" & volnyPort & "/"
+        Global.ftpcyrilor.My.MySettings.Default("ftpServer") = "ftp://localhost:" & volnyPort & "/"
     End Function
 
     <Fact>
@@ -71,6 +71,10 @@ Public Class frmMainTests
                     Threading.Thread.Sleep(100)
                 End Try
             Next
+            'Trusts the stand-in's certificate, made for localhost, and no other.
+            Dim certifikat As String = New Security.Cryptography.X509Certificates.X509Certificate(server & ".pem").GetCertHashString()
+            Net.ServicePointManager.ServerCertificateValidationCallback =
+                Function(s, c, r, chyby) chyby = Net.Security.SslPolicyErrors.RemoteCertificateChainErrors AndAlso c.GetCertHashString() = certifikat
             zapis(soubory.Keys.ToArray())
             Dim frm As New frmMain()
             Assert.Equal("ÚSPĚCH! Soubory byly nahrány.", spust(frm))
@@ -80,7 +84,9 @@ Public Class frmMainTests
             Next
         Finally
             stub.Kill()
+            Net.ServicePointManager.ServerCertificateValidationCallback = Nothing
             Directory.Delete(server, True)
+            File.Delete(server & ".pem")
         End Try
     End Sub
 
