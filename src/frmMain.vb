@@ -69,7 +69,7 @@ Public Class frmMain
             Rqst.Method = Net.WebRequestMethods.Ftp.GetFileSize
             Dim response As System.Net.FtpWebResponse = Rqst.GetResponse
             Dim rStream As System.IO.Stream = response.GetResponseStream
-            ftp = CStr(response.ContentLength)
+            ftp = response.ContentLength
             rStream.Close()
             rStream.Dispose()
             response.Close()
