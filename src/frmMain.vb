@@ -92,7 +92,6 @@ Public Class frmMain
     Public Sub Delay(ByVal dblSecs As Double)
         Const TICK As Double = 1.1574074074074073E-05
         Dim dblWaitTil As Date
-        Now.AddSeconds(TICK)
         dblWaitTil = Now.AddSeconds(TICK).AddSeconds(dblSecs)
         Do Until Now > dblWaitTil
             Application.DoEvents()
